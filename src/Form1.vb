@@ -32,9 +32,10 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        ' Only the Running state shows a message; stopped and pending states show nothing.
         If ServiceController1.Status = ServiceControllerStatus.Running Then
             MessageBox.Show("The service is running.")
+        Else
+            MessageBox.Show("The service is not running.")
         End If
     End Sub
 
