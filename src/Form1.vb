@@ -23,15 +23,24 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' Stop Service.
-        ServiceController1.Stop()
+        Try
+            ServiceController1.Stop()
+        Catch ex As InvalidOperationException
+            MessageBox.Show(ex.Message)
+        End Try
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         ' Start Service.
-         ServiceController1.Start()
+        Try
+            ServiceController1.Start()
+        Catch ex As InvalidOperationException
+            MessageBox.Show(ex.Message)
+        End Try
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        ServiceController1.Refresh()
         If ServiceController1.Status = ServiceControllerStatus.Running Then
             MessageBox.Show("The service is running.")
         Else

@@ -36,6 +36,14 @@ Public Class Form1Tests
         Return If(field Is Nothing, Nothing, CStr(field.GetValue(open)))
     End Function
 
+    ' Brings "Service1" to the state a test begins in, whatever an earlier run left, and reads it afresh after.
+    Private Sub Begin(ByVal running As Boolean)
+        If running <> (service.Status = ServiceControllerStatus.Running) Then
+            If running Then service.Start() Else service.Stop()
+        End If
+        service.Refresh()
+    End Sub
+
     Private Shared Function OpenForm() As Form1
         Dim form As New Form1()
         form.Show()
@@ -51,25 +59,27 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub StopButtonStopsTheService()
-        service.Start()
+        Begin(True)
         Using form = OpenForm()
             form.Button1.PerformClick()
+            Assert.NotNull(ReadOpenWindow(AddressOf form.Button1.PerformClick, AddressOf MessageText))
         End Using
         Assert.Equal(ServiceControllerStatus.Stopped, service.Status)
     End Sub
 
     <Fact>
     Public Sub StartButtonStartsTheService()
-        service.Stop()
+        Begin(False)
         Using form = OpenForm()
             form.Button2.PerformClick()
+            Assert.NotNull(ReadOpenWindow(AddressOf form.Button2.PerformClick, AddressOf MessageText))
         End Using
         Assert.Equal(ServiceControllerStatus.Running, service.Status)
     End Sub
 
     <Fact>
     Public Sub StatusButtonAnswersWhetherTheServiceRuns()
-        service.Start()
+        Begin(True)
         Using form = OpenForm()
             Assert.Equal("The service is running.", ReadOpenWindow(AddressOf form.Button3.PerformClick, AddressOf MessageText))
             form.Button1.PerformClick()
